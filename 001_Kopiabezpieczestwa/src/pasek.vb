@@ -153,6 +153,20 @@ Public Class pasek
             ' SaveProgress is raised on this worker thread during zip1.Save.
             AddHandler zip1.SaveProgress, AddressOf SaveProgress
 
+            ' The folder list is checked second, so a non-empty password from the first
+            ' queued folder takes precedence over the one from the first queued file.
+            ' Passwords of later items are not read.
+            If list_plikowDoSpakowania_skopiowana.Count > 0 Then
+                If list_plikowDoSpakowania_skopiowana(0).Item5 <> "" Then
+                    zip1.Password = list_plikowDoSpakowania_skopiowana(0).Item5
+                End If
+            End If
+            If list_folderowDoSpakowania.Count > 0 Then
+                If list_folderowDoSpakowania(0).Item4 <> "" Then
+                    zip1.Password = list_folderowDoSpakowania(0).Item4
+                End If
+            End If
+
 
             If list_plikowDoSpakowania_skopiowana.Count = 0 Then
                 'nie ma czego pakować
@@ -246,19 +260,6 @@ Public Class pasek
                 Else
 
 
-                    ' The folder list is checked second, so a non-empty password from the first
-                    ' queued folder takes precedence over the one from the first queued file.
-                    ' Passwords of later items are not read.
-                    If list_plikowDoSpakowania_skopiowana.Count > 0 Then
-                        If list_plikowDoSpakowania_skopiowana(0).Item5 <> "" Then
-                            zip1.Password = list_plikowDoSpakowania_skopiowana(0).Item5
-                        End If
-                    End If
-                    If list_folderowDoSpakowania.Count > 0 Then
-                        If list_folderowDoSpakowania(0).Item4 <> "" Then
-                            zip1.Password = list_folderowDoSpakowania(0).Item4
-                        End If
-                    End If
                     zip1.Save(zipPath)
                 End If
 
@@ -502,7 +503,7 @@ Public Class pasek
                                     Dim di As New DirectoryInfo(folder)
                                     ' Example: source C:\Dane\ and folder C:\Dane\Zdjecia\2020
                                     ' give Zdjecia\2020, created under the target if missing.
-                                    Dim replasc As String = folder.Replace(source, "")
+                                    Dim replasc As String = folder.Replace("/", "\").Replace(source, "")
 
                                     If Not System.IO.Directory.Exists(list_folderowDoSkopiowania(w).Item2 & "\" & replasc) Then
                                         System.IO.Directory.CreateDirectory(list_folderowDoSkopiowania(w).Item2 & "\" & replasc)
