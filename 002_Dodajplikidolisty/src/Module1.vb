@@ -28,11 +28,23 @@ Module Module1
         ' The console stays hidden; the process lives on through the message loop started below.
         ShowWindow(mp, SW_HIDE)
         Console.WriteLine(Diagnostics.Process.GetCurrentProcess.ProcessName.ToString)
+        broadcast = XDBroadcast.CreateBroadcast(XDTransportMode.WindowsMessaging, True)
+        ' Another instance already listens: it shows the paths, and this one ends.
+        If CheckIfRunning() Then
+            For Each arg As String In args
+                broadcast.SendToChannel("Vm-backup", arg)
+            Next
+            Return
+        End If
+        ' Closing the window ends the program; the next menu click starts a new listener.
+        AddHandler Dodawanieplikow.FormClosed, Sub() Application.Exit()
         listener = New XDListener()
         listener.RegisterChannel("Vm-backup")
         AddHandler listener.MessageReceived, New XDListener.XDMessageHandler(AddressOf listener_MessageReceived)
-        broadcast = XDBroadcast.CreateBroadcast(XDTransportMode.WindowsMessaging, True)
         broadcast.SendToChannel("Vm-backup", "Zarejestrowano kanał Vm-backup")
+        For Each arg As String In args
+            broadcast.SendToChannel("Vm-backup", arg)
+        Next
         Dim identity As WindowsIdentity = WindowsIdentity.GetCurrent()
         Dim principal As New WindowsPrincipal(identity)
         ' Under UAC an unelevated token reports false even for an administrator account.
