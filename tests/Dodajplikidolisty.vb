@@ -15,7 +15,7 @@ Public Class DodajplikidolistyTests
     Public Sub Sciezki_z_kanalu_pokazuja_okno_z_wierszami()
         Dim odbior As MethodInfo = GetType(Module1).GetMethod("listener_MessageReceived", BindingFlags.NonPublic Or BindingFlags.Static)
         For Each wiadomosc In {"Zarejestrowano kanał Vm-backup", plik, ws(dane), ws(dane) & "\brak"}
-            odbior.Invoke(Nothing, {Nothing, New XDMessageEventArgs(New DataGram("Vm-backup", wiadomosc))})
+            odbior.Invoke(Nothing, {Nothing, New XDMessageEventArgs(New DataGram(wiadomosc))})
         Next
 
         Dim okno As Dodawanieplikow = Application.OpenForms.OfType(Of Dodawanieplikow)().Single()

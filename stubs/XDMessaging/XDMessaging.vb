@@ -8,11 +8,9 @@ Public Enum XDTransportMode
 End Enum
 
 Public Class DataGram
-    Public ReadOnly Channel As String
     Public ReadOnly Message As String
 
-    Public Sub New(ByVal channel As String, ByVal message As String)
-        Me.Channel = channel
+    Public Sub New(ByVal message As String)
         Me.Message = message
     End Sub
 
@@ -46,10 +44,10 @@ Public Class XDBroadcast
     End Function
 
     ''' <summary>
-    ''' The datagram holds the channel's name, a line break and the message, in UTF-8.
+    ''' The datagram holds the message in UTF-8; the port tells the channel.
     ''' </summary>
     Public Sub SendToChannel(ByVal channel As String, ByVal message As String) Implements IXDBroadcast.SendToChannel
-        Dim bytes() As Byte = Encoding.UTF8.GetBytes(channel & vbLf & message)
+        Dim bytes() As Byte = Encoding.UTF8.GetBytes(message)
         Using client As New UdpClient()
             client.Send(bytes, bytes.Length, New IPEndPoint(IPAddress.Loopback, DataGram.Port(channel)))
         End Using
@@ -60,21 +58,18 @@ Public Class XDListener
     Public Delegate Sub XDMessageHandler(ByVal sender As Object, ByVal e As XDMessageEventArgs)
     Public Event MessageReceived As XDMessageHandler
 
-    Private ReadOnly clients As New List(Of UdpClient)
+    Private client As UdpClient
     Private WithEvents odbior As New System.Windows.Forms.Timer With {.Interval = 100}
 
     Public Sub RegisterChannel(ByVal channelName As String)
-        clients.Add(New UdpClient(New IPEndPoint(IPAddress.Loopback, DataGram.Port(channelName))))
+        client = New UdpClient(New IPEndPoint(IPAddress.Loopback, DataGram.Port(channelName)))
         odbior.Start()
     End Sub
 
     Private Sub odbior_Tick(sender As Object, e As EventArgs) Handles odbior.Tick
-        For Each client As UdpClient In clients
-            While client.Available > 0
-                Dim nadawca As IPEndPoint = Nothing
-                Dim pola() As String = Encoding.UTF8.GetString(client.Receive(nadawca)).Split({vbLf}, 2, StringSplitOptions.None)
-                RaiseEvent MessageReceived(Me, New XDMessageEventArgs(New DataGram(pola(0), pola(1))))
-            End While
-        Next
+        While client.Available > 0
+            Dim nadawca As IPEndPoint = Nothing
+            RaiseEvent MessageReceived(Me, New XDMessageEventArgs(New DataGram(Encoding.UTF8.GetString(client.Receive(nadawca)))))
+        End While
     End Sub
 End Class
