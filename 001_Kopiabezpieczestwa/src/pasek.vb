@@ -16,9 +16,10 @@ Public Class pasek
     Dim list_folderowDoSpakowania As New List(Of Tuple(Of String, String, DateTime, String))
     Dim list_folderowDoSkopiowania As New List(Of Tuple(Of String, String, String))
     ''' <summary>
-    ''' Journal lines, appended to Pliki\dziennik.txt when BackgroundWorker2 completes.
+    ''' Journal lines, appended to Pliki\dziennik.txt when BackgroundWorker2 completes. Synchronized,
+    ''' as Button1_Click adds to it while a worker does.
     ''' </summary>
-    Dim listaZdarzen As New List(Of String)
+    Dim listaZdarzen As IList = ArrayList.Synchronized(New List(Of String))
     ''' <summary>
     ''' Rows of time, status and path for Form1.ListView3.
     ''' </summary>
@@ -173,7 +174,6 @@ Public Class pasek
             Else
 
                 raportProgress = False
-                Using zip1
                     For i = 0 To list_plikowDoSpakowania_skopiowana.Count - 1
                         target = (list_plikowDoSpakowania_skopiowana(i).Item3).ToString
                         Try
@@ -193,7 +193,6 @@ Public Class pasek
                         ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
                     Next
 
-                End Using
 
             End If
 
@@ -211,7 +210,6 @@ Public Class pasek
                         Exit For
                     Else
 
-                        Using zip1
 
 
                             target = (list_folderowDoSpakowania(i).Item2).ToString
@@ -244,7 +242,6 @@ Public Class pasek
                                 listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--pakowanie nieudane--" + ex.ToString)
                             End Try
 
-                        End Using
                         ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
                     End If
 
@@ -322,7 +319,7 @@ Public Class pasek
                                 ' Example: 2048 of 8192 bytes gives 25. A zero-length file never
                                 ' enters the loop, so there is no division by zero.
                                 BackgroundWorker1.ReportProgress(odczyt.Position / _Length * 100)
-                                setLabelTxt("Kopiuje bajty : (" & odczyt.Position.ToString & "/" & (_Length * 100).ToString & ")", Label6)
+                                setLabelTxt("Kopiuje bajty : (" & odczyt.Position.ToString & "/" & _Length.ToString & ")", Label6)
 
                                 readbit = odczyt.Read(_Buffer, 0, 4096)
                                 zapis.Write(_Buffer, 0, readbit)
@@ -333,7 +330,7 @@ Public Class pasek
                             zapis.Close()
                             odczyt.Close()
                             tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "nadpisano plik", (list_plikowDokopii(i).Item2).ToString))
-                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "nadpisano plik do" + vbTab + (zipPath).ToString)
+                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "nadpisano plik do" + vbTab + (list_plikowDokopii(i).Item3).ToString)
 
                             ' Both counters advance for overwritten, skipped and newly copied
                             ' files alike.
@@ -341,11 +338,12 @@ Public Class pasek
                             ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
 
                         Else
+                            odczyt.Close()
                             ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
                             ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
 
                             tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "plik jest aktualny", (list_plikowDokopii(i).Item2).ToString))
-                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "w lokalizacji znajduje się aktualny plik" + vbTab + (zipPath).ToString)
+                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "w lokalizacji znajduje się aktualny plik" + vbTab + (list_plikowDokopii(i).Item3).ToString)
                         End If
 
                     Else
@@ -363,7 +361,7 @@ Public Class pasek
 
                             BackgroundWorker1.ReportProgress(odczyt.Position / _Length * 100)
 
-                            setLabelTxt("Kopiuje bajty : (" & odczyt.Position.ToString & "/" & (_Length * 100).ToString & ")", Label6)
+                            setLabelTxt("Kopiuje bajty : (" & odczyt.Position.ToString & "/" & _Length.ToString & ")", Label6)
 
                             readbit = odczyt.Read(_Buffer, 0, 4096)
                             zapis.Write(_Buffer, 0, readbit)
@@ -376,7 +374,7 @@ Public Class pasek
                         odczyt.Close()
 
                         tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano plik", (list_plikowDokopii(i).Item2).ToString))
-                        listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "skopiowano plik do" + vbTab + (zipPath).ToString)
+                        listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "skopiowano plik do" + vbTab + (list_plikowDokopii(i).Item3).ToString)
 
                         ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
                         ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
@@ -567,6 +565,7 @@ Public Class pasek
                                                         setLabelTxt("Nadpisano (" + licznik_kopiowanie.ToString + "/" + folderSize.ToString + ")", Label6)
 
                                                     Else
+                                                        odczyt.Close()
                                                         ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
                                                         licznik_kopiowanie = licznik_kopiowanie + 1
 
