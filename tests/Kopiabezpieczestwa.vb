@@ -66,19 +66,51 @@ Public Class KopiabezpieczestwaTests
         Assert.Contains(" skopiowano do", wpisy(3))
     End Sub
 
+    ''' <summary>
+    ''' Clicks Anuluj once a worker puts the given text on a label, while it waits for the label.
+    ''' </summary>
+    Private Shared Function anulujPrzy(ByVal etykieta As Func(Of pasek, Label), ByVal tekst As String) As Action(Of pasek)
+        Return Sub(pasek) AddHandler etykieta(pasek).TextChanged, Sub(s, e) If CType(s, Label).Text.Contains(tekst) Then pasek.Button1.PerformClick()
+    End Function
+
     <Fact>
     Public Sub Anuluj_zatrzymuje_kopiowanie_i_zapisuje_to_w_dzienniku()
-        File.WriteAllBytes(dane & "/duzy.bin", New Byte(4 * 1024 * 1024 - 1) {})
+        File.WriteAllBytes(dane & "/duzy.bin", New Byte(8191) {})
+        File.WriteAllText(dane & "/b.txt", "bbb")
+        Directory.CreateDirectory(dane & "/kat")
+        Directory.CreateDirectory(dane & "/zip")
+        Dim przed As Integer = File.ReadAllLines(dziennik).Length
+        Dim z As String = ws(dane)
+        Dim okno As pasek = Nothing
+
+        ' Cancelled in the middle of a file: that file is deleted, and nothing after it is copied.
+        kopia("", "", z & "\duzy.bin|" & cel & vbCrLf & z & "\b.txt|" & cel, z & "\kat|" & cel, Sub(pasek)
+                                                                                              okno = pasek
+                                                                                              anulujPrzy(Function(p) p.Label6, "Kopiuje bajty")(pasek)
+                                                                                          End Sub)
+        Assert.Equal("Zamknij", okno.Button1.Text)
+        Assert.Empty(Directory.GetFileSystemEntries(cel))
+        Assert.Contains(noweWpisy(przed), Function(w) w.EndsWith("--pakowanie anulowane (00)--"))
+
+        ' Cancelled while zipping: no archive, and an existing copy is left as it was.
+        File.WriteAllText(cel & "\b.txt", "stary")
+        File.SetLastWriteTime(cel & "\b.txt", Date.Now.AddHours(-1))
+        kopia("", z & "\zip|" & cel, z & "\b.txt|" & cel, z & "\kat|" & cel, anulujPrzy(Function(p) p.Label3, "Pakowanie folderu"))
+        Assert.Equal({"b.txt"}, Directory.GetFileSystemEntries(cel).Select(AddressOf Path.GetFileName))
+        Assert.Equal("stary", File.ReadAllText(cel & "\b.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub Anuluj_w_kopiowaniu_folderu_usuwa_przerwany_plik_i_czeka_na_watek()
+        Directory.CreateDirectory(dane & "/kat")
+        File.WriteAllText(dane & "/kat/y.txt", "yyy")
         Dim przed As Integer = File.ReadAllLines(dziennik).Length
 
-        kopia("", "", ws(dane) & "\duzy.bin|" & cel, "", Sub(pasek)
-                                                              czekaj(Function() pasek.BackgroundWorker1.IsBusy)
-                                                              pasek.Button1.PerformClick()
-                                                              Assert.Equal("Zamknij", pasek.Button1.Text)
-                                                          End Sub)
+        Dim wiersze = kopia("", "", "", ws(dane) & "\kat|" & cel, anulujPrzy(Function(p) p.Label5, "y.txt"))
 
-        Assert.True(New FileInfo(cel & "\duzy.bin").Length < 4 * 1024 * 1024)
-        Assert.Contains(noweWpisy(przed), Function(w) w.EndsWith("--pakowanie anulowane (00)--"))
+        Assert.False(File.Exists(cel & "\kat\y.txt"))
+        Assert.Empty(wiersze)
+        Assert.Equal({"--kopiowanie anulowane (01)--"}, noweWpisy(przed).Select(Function(w) w.Substring(19)))
     End Sub
 
     <Fact>

@@ -72,18 +72,17 @@ Public Class pasek
 
         If BackgroundWorker1.IsBusy = True Then
             BackgroundWorker1.CancelAsync()
+            _cancel = True
 
             Button1.Text = "Zamknij"
             listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--pakowanie anulowane (00)--")
         End If
 
-        ' Cancelling the folder copy closes this form and blackscreen at once. Cancelling the zip
-        ' step only relabels the button.
+        ' Either way this form and blackscreen close in BackgroundWorker2_RunWorkerCompleted, once
+        ' the worker has stopped using their controls.
         If BackgroundWorker2.IsBusy = True Then
             BackgroundWorker2.CancelAsync()
             listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--kopiowanie anulowane (01)--")
-            Me.Close()
-            blackscreen.Close()
         End If
 
     End Sub
@@ -265,8 +264,8 @@ Public Class pasek
         End If
         zip1.Dispose()
 
-        ' Single-file copy runs after the archive step and is not skipped when zipping was
-        ' cancelled. Cancellation is then checked per buffer.
+        ' Single-file copy runs after the archive step. Cancellation is checked before each file
+        ' and per buffer; a file cut short is deleted, so that the next run copies it again.
         If list_plikowDokopii.Count = 0 Then
 
         Else
@@ -283,6 +282,10 @@ Public Class pasek
                                 End Sub)
 
             For i = 0 To list_plikowDokopii.Count - 1
+                If BackgroundWorker1.CancellationPending = True Then
+                    e.Cancel = True
+                    Exit For
+                End If
 
                 setLabelTxt("Kopiowanie pliku: " & (list_plikowDokopii(i).Item2).ToString, Label3)
                 setLabelTxt("do : " & (list_plikowDokopii(i).Item3).ToString, Label4)
@@ -329,6 +332,10 @@ Public Class pasek
                             zapis.Flush()
                             zapis.Close()
                             odczyt.Close()
+                            If e.Cancel = True Then
+                                File.Delete(list_plikowDokopii(i).Item3 & "\" & nazwaPlik)
+                                Exit For
+                            End If
                             tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "nadpisano plik", (list_plikowDokopii(i).Item2).ToString))
                             listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "nadpisano plik do" + vbTab + (list_plikowDokopii(i).Item3).ToString)
 
@@ -372,6 +379,10 @@ Public Class pasek
                         zapis.Flush()
                         zapis.Close()
                         odczyt.Close()
+                        If e.Cancel = True Then
+                            File.Delete(list_plikowDokopii(i).Item3 & "\" & nazwaPlik)
+                            Exit For
+                        End If
 
                         tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano plik", (list_plikowDokopii(i).Item2).ToString))
                         listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "skopiowano plik do" + vbTab + (list_plikowDokopii(i).Item3).ToString)
@@ -560,6 +571,10 @@ Public Class pasek
                                                         zapis.Flush()
                                                         zapis.Close()
                                                         odczyt.Close()
+                                                        If e.Cancel = True Then
+                                                            File.Delete(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name)
+                                                            Exit For
+                                                        End If
                                                         ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
                                                         licznik_kopiowanie = licznik_kopiowanie + 1
                                                         setLabelTxt("Nadpisano (" + licznik_kopiowanie.ToString + "/" + folderSize.ToString + ")", Label6)
@@ -599,6 +614,10 @@ Public Class pasek
                                                     zapis.Flush()
                                                     zapis.Close()
                                                     odczyt.Close()
+                                                    If e.Cancel = True Then
+                                                        File.Delete(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name)
+                                                        Exit For
+                                                    End If
 
                                                     ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
 
@@ -630,7 +649,9 @@ Public Class pasek
                         End If
 
                     End While
-
+                    If e.Cancel = True Then
+                        Exit For
+                    End If
 
                     tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano folder", (list_folderowDoSkopiowania(w).Item1).ToString))
                     listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_folderowDoSkopiowania(w).Item1).ToString + vbTab + " skopiowano do" + vbTab + ((list_folderowDoSkopiowania(w).Item2 & "\" & nazwa).ToString))
@@ -673,11 +694,14 @@ Public Class pasek
     End Sub
 
     ''' <summary>
-    ''' Always chains into the folder copy, also after cancellation. BackgroundWorker2 then checks
-    ''' the flag itself.
+    ''' Always chains into the folder copy, also after cancellation. A cancel of BackgroundWorker1
+    ''' is then handed on, and BackgroundWorker2 checks its own flag.
     ''' </summary>
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         BackgroundWorker2.RunWorkerAsync()
+        If _cancel = True Then
+            BackgroundWorker2.CancelAsync()
+        End If
     End Sub
 
 
