@@ -144,7 +144,7 @@ Public Class pasek
         ' "Anulowano" row is recorded.
         If BackgroundWorker1.CancellationPending = True Then
             tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano plik", " Anulowano"))
-            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + " Anulowano" + vbTab + "skopiowano plik do" + vbTab + (zipPath).ToString)
+            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + " Anulowano" + vbTab + "skopiowano plik do" + vbTab + zipPath)
             zip1.Dispose()
 
             e.Cancel = True
@@ -174,17 +174,17 @@ Public Class pasek
 
                 raportProgress = False
                     For i = 0 To list_plikowDoSpakowania_skopiowana.Count - 1
-                        target = (list_plikowDoSpakowania_skopiowana(i).Item3).ToString
+                        target = list_plikowDoSpakowania_skopiowana(i).Item3
                         Try
                             ' Every file goes into the "pliki" folder of the archive. UpdateFile
                             ' replaces an entry of the same name instead of failing on a
                             ' duplicate.
                             zip1.UpdateFile(RTrim(list_plikowDoSpakowania_skopiowana(i).Item2), "pliki")
 
-                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "spakowano plik", (list_plikowDoSpakowania_skopiowana(i).Item2).ToString))
-                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDoSpakowania_skopiowana(i).Item2).ToString + vbTab + " spakowano plik do" + vbTab + (zipPath).ToString)
+                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "spakowano plik", list_plikowDoSpakowania_skopiowana(i).Item2))
+                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_plikowDoSpakowania_skopiowana(i).Item2 + vbTab + " spakowano plik do" + vbTab + zipPath)
                         Catch ex As Exception
-                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "pakowanie nieudane sprawdź dziennik zdarzeń!", (list_plikowDoSpakowania_skopiowana(i).Item2).ToString))
+                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "pakowanie nieudane sprawdź dziennik zdarzeń!", list_plikowDoSpakowania_skopiowana(i).Item2))
                             listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--pakowanie nieudane--" + ex.ToString)
 
                         End Try
@@ -202,7 +202,7 @@ Public Class pasek
                 raportProgress = False
 
                 For i = 0 To list_folderowDoSpakowania.Count - 1
-                    setLabelTxt("Pakowanie folderu: " & (list_folderowDoSpakowania(i).Item1).ToString, Label3)
+                    setLabelTxt("Pakowanie folderu: " & list_folderowDoSpakowania(i).Item1, Label3)
                     setLabelTxt2("Trwa obliczanie czasu pakowania, nie zamykaj okna! Duża liczba plików, folderów lub ich duży rozmiar może spowolnić ten proces. Nie martw się, jeśli trwa to trochę dłużej.", Label5)
                     setLabelTxt2("Trwa obliczanie czasu pakowania, nie zamykaj okna!", Label6)
                     If BackgroundWorker1.CancellationPending = True Then
@@ -211,7 +211,7 @@ Public Class pasek
 
 
 
-                            target = (list_folderowDoSpakowania(i).Item2).ToString
+                            target = list_folderowDoSpakowania(i).Item2
                             ' The last path segment names the folder inside the archive. Example:
                             ' C:\Dane\Zdjecia is stored under "Zdjecia". A path ending in a
                             ' backslash gives an empty last segment.
@@ -233,11 +233,11 @@ Public Class pasek
                                     Exit For
                                 End If
 
-                                tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "spakowano folder", (list_folderowDoSpakowania(i).Item1).ToString))
-                                listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_folderowDoSpakowania(i).Item1).ToString + vbTab + "spakowano folder do" + vbTab + (zipPath).ToString)
+                                tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "spakowano folder", list_folderowDoSpakowania(i).Item1))
+                                listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_folderowDoSpakowania(i).Item1 + vbTab + "spakowano folder do" + vbTab + zipPath)
 
                             Catch ex As Exception
-                                tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "pakowanie nieudane sprawdź dziennik zdarzeń!", (list_folderowDoSpakowania(i).Item1).ToString))
+                                tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "pakowanie nieudane sprawdź dziennik zdarzeń!", list_folderowDoSpakowania(i).Item1))
                                 listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--pakowanie nieudane--" + ex.ToString)
                             End Try
 
@@ -287,8 +287,8 @@ Public Class pasek
                     Exit For
                 End If
 
-                setLabelTxt("Kopiowanie pliku: " & (list_plikowDokopii(i).Item2).ToString, Label3)
-                setLabelTxt("do : " & (list_plikowDokopii(i).Item3).ToString, Label4)
+                setLabelTxt("Kopiowanie pliku: " & list_plikowDokopii(i).Item2, Label3)
+                setLabelTxt("do : " & list_plikowDokopii(i).Item3, Label4)
 
                 Dim splited() As String = list_plikowDokopii(i).Item2.Split("\")
                 Dim nazwaPlik As String = splited(splited.Count - 1)
@@ -336,8 +336,8 @@ Public Class pasek
                                 File.Delete(list_plikowDokopii(i).Item3 & "\" & nazwaPlik)
                                 Exit For
                             End If
-                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "nadpisano plik", (list_plikowDokopii(i).Item2).ToString))
-                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "nadpisano plik do" + vbTab + (list_plikowDokopii(i).Item3).ToString)
+                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "nadpisano plik", list_plikowDokopii(i).Item2))
+                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_plikowDokopii(i).Item2 + vbTab + "nadpisano plik do" + vbTab + list_plikowDokopii(i).Item3)
 
                             ' Both counters advance for overwritten, skipped and newly copied
                             ' files alike.
@@ -349,8 +349,8 @@ Public Class pasek
                             ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
                             ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
 
-                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "plik jest aktualny", (list_plikowDokopii(i).Item2).ToString))
-                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "w lokalizacji znajduje się aktualny plik" + vbTab + (list_plikowDokopii(i).Item3).ToString)
+                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "plik jest aktualny", list_plikowDokopii(i).Item2))
+                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_plikowDokopii(i).Item2 + vbTab + "w lokalizacji znajduje się aktualny plik" + vbTab + list_plikowDokopii(i).Item3)
                         End If
 
                     Else
@@ -384,15 +384,15 @@ Public Class pasek
                             Exit For
                         End If
 
-                        tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano plik", (list_plikowDokopii(i).Item2).ToString))
-                        listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_plikowDokopii(i).Item2).ToString + vbTab + "skopiowano plik do" + vbTab + (list_plikowDokopii(i).Item3).ToString)
+                        tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano plik", list_plikowDokopii(i).Item2))
+                        listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_plikowDokopii(i).Item2 + vbTab + "skopiowano plik do" + vbTab + list_plikowDokopii(i).Item3)
 
                         ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
                         ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
                     End If
 
                 Catch ex As Exception
-                    tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "kopiowanie nieudane sprawdź dziennik zdarzeń!", (list_plikowDokopii(i).Item2).ToString))
+                    tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "kopiowanie nieudane sprawdź dziennik zdarzeń!", list_plikowDokopii(i).Item2))
                     listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--kopiowanie nieudane--" + "(" & (list_plikowDokopii(i).Item3) & nazwaPlik & ")" + ex.ToString)
 
                 End Try
@@ -443,7 +443,7 @@ Public Class pasek
         'kopiowanie folderów    '// kopiowanie pliku (oszczędzanie, sprawdzanie zmian i kopiowanie zmian)
         If BackgroundWorker2.CancellationPending = True Then
             tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano plik", " Anulowano"))
-            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + " Anulowano" + vbTab + "skopiowano plik do" + vbTab + (zipPath).ToString)
+            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + " Anulowano" + vbTab + "skopiowano plik do" + vbTab + zipPath)
             e.Cancel = True
 
 
@@ -456,17 +456,13 @@ Public Class pasek
                     Exit For
                 End If
 
-                If BackgroundWorker2.CancellationPending = True Then
-                    Exit For
-                End If
 
-
-                setLabelTxt("Kopiowanie plików: " & (list_folderowDoSkopiowania(w).Item1).ToString, Label3)
-                setLabelTxt("do : " & (list_folderowDoSkopiowania(w).Item2).ToString, Label4)
+                setLabelTxt("Kopiowanie plików: " & list_folderowDoSkopiowania(w).Item1, Label3)
+                setLabelTxt("do : " & list_folderowDoSkopiowania(w).Item2, Label4)
 
                 ' A folder queued with itself as the target is not copied. It is only logged, and
                 ' it still takes its ProgressBar1 step.
-                If RTrim((list_folderowDoSkopiowania(w).Item1).ToString) <> RTrim((list_folderowDoSkopiowania(w).Item2).ToString) Then
+                If RTrim(list_folderowDoSkopiowania(w).Item1) <> RTrim(list_folderowDoSkopiowania(w).Item2) Then
 
                     Dim splited() As String = list_folderowDoSkopiowania(w).Item1.Split("\")
                     Dim nazwa = splited(splited.Count - 1)
@@ -500,8 +496,6 @@ Public Class pasek
                             If folders.Count = 0 Then
                                 Exit While
                             Else
-                                list2.Clear()
-
                                 For Each folder As String In folders
                                     If BackgroundWorker2.CancellationPending = True Then
                                         e.Cancel = True
@@ -529,15 +523,13 @@ Public Class pasek
                                             Exit For
                                         End If
 
-                                        Dim sciezka As String = Path.Combine(list_folderowDoSkopiowania(w).Item2 & "\" & replasc, fsi.Name)
-
                                         If TypeOf fsi Is System.IO.FileInfo Then
 
                                             Try
 
 
                                                 Dim odczyt As New FileStream(fsi.FullName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                                                setLabelTxt(fsi.FullName.ToString, Label5)
+                                                setLabelTxt(fsi.FullName, Label5)
 
                                                 If File.Exists(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name) Then
                                                     'LastWriteTime
@@ -627,7 +619,7 @@ Public Class pasek
                                                 End If
 
                                             Catch ex As Exception
-                                                tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "kopiowanie nieudane sprawdź dziennik zdarzeń!", (fsi.FullName).ToString))
+                                                tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "kopiowanie nieudane sprawdź dziennik zdarzeń!", fsi.FullName))
                                                 listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--kopiowanie nieudane--" + ex.ToString)
 
                                             End Try
@@ -653,13 +645,13 @@ Public Class pasek
                         Exit For
                     End If
 
-                    tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano folder", (list_folderowDoSkopiowania(w).Item1).ToString))
-                    listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_folderowDoSkopiowania(w).Item1).ToString + vbTab + " skopiowano do" + vbTab + ((list_folderowDoSkopiowania(w).Item2 & "\" & nazwa).ToString))
+                    tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "skopiowano folder", list_folderowDoSkopiowania(w).Item1))
+                    listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_folderowDoSkopiowania(w).Item1 + vbTab + " skopiowano do" + vbTab + (list_folderowDoSkopiowania(w).Item2 & "\" & nazwa))
                     ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
 
                 Else
-                    tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "folder nie może być rzutowany sam na siebie", (list_folderowDoSkopiowania(w).Item1).ToString))
-                    listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + (list_folderowDoSkopiowania(w).Item1).ToString + vbTab + " folder nie może być rzutowany sam na siebie.")
+                    tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "folder nie może być rzutowany sam na siebie", list_folderowDoSkopiowania(w).Item1))
+                    listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_folderowDoSkopiowania(w).Item1 + vbTab + " folder nie może być rzutowany sam na siebie.")
                     ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
                 End If
             Next
@@ -713,8 +705,7 @@ Public Class pasek
     Private Sub BackgroundWorker2_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
 
         'zapis zdarzeń do dziennika
-        Dim dziennik_path As Integer
-        dziennik_path = FreeFile()
+        Dim dziennik_path As Integer = FreeFile()
         ' OpenMode.Append keeps earlier runs in the journal. The Pliki folder under the
         ' application directory must already exist.
         FileOpen(dziennik_path, My.Application.Info.DirectoryPath & "\Pliki\dziennik.txt", OpenMode.Append)
@@ -735,9 +726,7 @@ Public Class pasek
         Next
 
 
-        Dim stopTime As New DateTime()
-        stopTime = Date.Now
-        Dim timStop As TimeSpan = (stopTime - startTime)
+        Dim timStop As TimeSpan = Date.Now - startTime
 
         ' The final "+1" step reserved when ProgressBar1.Maximum was set.
         ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
@@ -763,23 +752,23 @@ Public Class pasek
 
         ElseIf e.EventType = ZipProgressEventType.Saving_BeforeWriteEntry Then
             ProgressBar2.Invoke(Sub()
-                                    ProgressBar2.Maximum = CType(e, SaveProgressEventArgs).EntriesTotal
+                                    ProgressBar2.Maximum = e.EntriesTotal
                                 End Sub)
 
             ProgressBar2.Invoke(Sub()
                                     ' EntriesSaved counts entries already written, so +1 gives the
                                     ' 1-based number of the entry about to be written.
-                                    ProgressBar2.Value = CType(e, SaveProgressEventArgs).EntriesSaved + 1
+                                    ProgressBar2.Value = e.EntriesSaved + 1
                                 End Sub)
 
             Label5.Invoke(Sub()
-                              Label5.Text = "Zapisywanie:  (" + (CType(e, SaveProgressEventArgs).EntriesSaved + 1).ToString + "/" + CType(e, SaveProgressEventArgs).EntriesTotal.ToString + ")"
+                              Label5.Text = "Zapisywanie:  (" + (e.EntriesSaved + 1).ToString + "/" + e.EntriesTotal.ToString + ")"
                           End Sub)
 
             setLabelTxt2("-", Label6)
 
 
-            Dim splited() As String = CType(e, SaveProgressEventArgs).ArchiveName.ToString.ToString.ToString.Split("\")
+            Dim splited() As String = e.ArchiveName.Split("\")
             Dim path As String = splited(splited.Count - 1)
 
             Label4.Invoke(Sub()
@@ -788,7 +777,7 @@ Public Class pasek
 
             ' Zip entry names use "/" as separator, so the last segment is the file or folder
             ' name.
-            Dim splited2() As String = CType(e, SaveProgressEventArgs).CurrentEntry.ToString.ToString.Split("/")
+            Dim splited2() As String = e.CurrentEntry.ToString.Split("/")
             Dim path2 As String = splited2(splited2.Count - 1)
 
 
@@ -804,7 +793,7 @@ Public Class pasek
                                     ' Byte percentage of the current entry. Example: 512 of 2048
                                     ' bytes gives 25. This matches ProgressBar3's default Maximum
                                     ' of 100, which the single-file copy resets only afterwards.
-                                    ProgressBar3.Value = CType(e, SaveProgressEventArgs).BytesTransferred * 100 / CType(e, SaveProgressEventArgs).TotalBytesToTransfer
+                                    ProgressBar3.Value = e.BytesTransferred * 100 / e.TotalBytesToTransfer
                                 End Sub)
 
 
