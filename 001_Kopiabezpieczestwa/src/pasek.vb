@@ -11,7 +11,7 @@ Public Class pasek
     ''' Tuple fields: pack flag, source file path, target folder, date, password. list_plikowDokopii
     ''' uses the same layout.
     ''' </summary>
-    Dim list_plikowDoSpakowania_skopiowana As New List(Of Tuple(Of Boolean, String, String, DateTime, String))
+    Dim list_plikowDoSpakowania As New List(Of Tuple(Of Boolean, String, String, DateTime, String))
     Dim list_plikowDokopii As New List(Of Tuple(Of Boolean, String, String, DateTime, String))
     Dim list_folderowDoSpakowania As New List(Of Tuple(Of String, String, DateTime, String))
     Dim list_folderowDoSkopiowania As New List(Of Tuple(Of String, String, String))
@@ -48,7 +48,7 @@ Public Class pasek
         ' Timer1 delay.
         startTime = Date.Now
         'wyliczenie paska progressbar1
-        ProgressBar1.Maximum = (list_plikowDoSpakowania_skopiowana.Count + list_plikowDokopii.Count + list_folderowDoSkopiowania.Count + list_folderowDoSpakowania.Count + 1)
+        ProgressBar1.Maximum = (list_plikowDoSpakowania.Count + list_plikowDokopii.Count + list_folderowDoSkopiowania.Count + list_folderowDoSpakowania.Count + 1)
         ' The extra step in Maximum is taken in BackgroundWorker2_RunWorkerCompleted. Example: 3
         ' files to zip, 2 files to copy, 1 folder to zip and 1 folder to copy give 3 + 2 + 1 + 1 +
         ' 1 = 8.
@@ -97,7 +97,7 @@ Public Class pasek
         ' BackgroundWorker1 runs whenever there is anything to zip or any single file to copy. Its
         ' RunWorkerCompleted always starts BackgroundWorker2, so folder copies run last in both
         ' branches.
-        If (list_plikowDokopii.Count > 0) Or (list_folderowDoSpakowania.Count > 0) Or (list_plikowDoSpakowania_skopiowana.Count > 0) Then
+        If (list_plikowDokopii.Count > 0) Or (list_folderowDoSpakowania.Count > 0) Or (list_plikowDoSpakowania.Count > 0) Then
             BackgroundWorker1.RunWorkerAsync()
         Else
             BackgroundWorker2.RunWorkerAsync()
@@ -109,11 +109,11 @@ Public Class pasek
     ''' Every queueing method overwrites zipPath, so the last call decides the single archive name.
     ''' All zipped files and folders go into that one archive.
     ''' </summary>
-    Public Sub pojedynczeplikiAkcja(ByVal _pojedyncze_pliki_pakuje As Boolean, ByVal _files As String, ByVal _folderDocelowySciezka As String, ByVal Data As Date, ByVal _haslo_do_spakowanych_plikow As String)
+    Public Sub pojedynczeplikiAkcja(ByVal _pojedyncze_pliki_pakuje As Boolean, ByVal _plik As String, ByVal _folderDocelowySciezka As String, ByVal Data As Date, ByVal _haslo_do_spakowanych_plikow As String)
 
         zipPath = _folderDocelowySciezka & "\" & Data & ".zip"
 
-        list_plikowDoSpakowania_skopiowana.Add(Tuple.Create(_pojedyncze_pliki_pakuje, _files, _folderDocelowySciezka, Data, _haslo_do_spakowanych_plikow))
+        list_plikowDoSpakowania.Add(Tuple.Create(_pojedyncze_pliki_pakuje, _plik, _folderDocelowySciezka, Data, _haslo_do_spakowanych_plikow))
 
     End Sub
     Public Sub folderyAkcja(ByVal _folder As String, ByVal _folderDocelowySciezka As String, ByVal Data As Date, ByVal _haslo_do_spakowanych_plikow As String)
@@ -127,9 +127,9 @@ Public Class pasek
         list_folderowDoSkopiowania.Add(Tuple.Create(_folder, _folderDocelowySciezka, _haslo_do_spakowanych_plikow))
 
     End Sub
-    Public Sub kopiowaniePliku(ByVal _pojedyncze_pliki_pakuje As Boolean, ByVal _files As String, ByVal _folderDocelowySciezka As String, ByVal Data As Date, ByVal _haslo_do_spakowanych_plikow As String)
+    Public Sub kopiowaniePliku(ByVal _pojedyncze_pliki_pakuje As Boolean, ByVal _plik As String, ByVal _folderDocelowySciezka As String, ByVal Data As Date, ByVal _haslo_do_spakowanych_plikow As String)
         zipPath = _folderDocelowySciezka & "\" & Data & ".zip"
-        list_plikowDokopii.Add(Tuple.Create(_pojedyncze_pliki_pakuje, _files, _folderDocelowySciezka, Data, _haslo_do_spakowanych_plikow))
+        list_plikowDokopii.Add(Tuple.Create(_pojedyncze_pliki_pakuje, _plik, _folderDocelowySciezka, Data, _haslo_do_spakowanych_plikow))
     End Sub
 
     ''' <summary>
@@ -156,9 +156,9 @@ Public Class pasek
             ' The folder list is checked second, so a non-empty password from the first
             ' queued folder takes precedence over the one from the first queued file.
             ' Passwords of later items are not read.
-            If list_plikowDoSpakowania_skopiowana.Count > 0 Then
-                If list_plikowDoSpakowania_skopiowana(0).Item5 <> "" Then
-                    zip1.Password = list_plikowDoSpakowania_skopiowana(0).Item5
+            If list_plikowDoSpakowania.Count > 0 Then
+                If list_plikowDoSpakowania(0).Item5 <> "" Then
+                    zip1.Password = list_plikowDoSpakowania(0).Item5
                 End If
             End If
             If list_folderowDoSpakowania.Count > 0 Then
@@ -168,23 +168,23 @@ Public Class pasek
             End If
 
 
-            If list_plikowDoSpakowania_skopiowana.Count = 0 Then
+            If list_plikowDoSpakowania.Count = 0 Then
                 'nie ma czego pakować
             Else
 
                 raportProgress = False
-                    For i = 0 To list_plikowDoSpakowania_skopiowana.Count - 1
-                        target = list_plikowDoSpakowania_skopiowana(i).Item3
+                    For i = 0 To list_plikowDoSpakowania.Count - 1
+                        target = list_plikowDoSpakowania(i).Item3
                         Try
                             ' Every file goes into the "pliki" folder of the archive. UpdateFile
                             ' replaces an entry of the same name instead of failing on a
                             ' duplicate.
-                            zip1.UpdateFile(RTrim(list_plikowDoSpakowania_skopiowana(i).Item2), "pliki")
+                            zip1.UpdateFile(RTrim(list_plikowDoSpakowania(i).Item2), "pliki")
 
-                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "spakowano plik", list_plikowDoSpakowania_skopiowana(i).Item2))
-                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_plikowDoSpakowania_skopiowana(i).Item2 + vbTab + " spakowano plik do" + vbTab + zipPath)
+                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "spakowano plik", list_plikowDoSpakowania(i).Item2))
+                            listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + vbTab + list_plikowDoSpakowania(i).Item2 + vbTab + " spakowano plik do" + vbTab + zipPath)
                         Catch ex As Exception
-                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "pakowanie nieudane sprawdź dziennik zdarzeń!", list_plikowDoSpakowania_skopiowana(i).Item2))
+                            tupleNaForme1.Add(Tuple.Create(Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), "pakowanie nieudane sprawdź dziennik zdarzeń!", list_plikowDoSpakowania(i).Item2))
                             listaZdarzen.Add(Date.Now.ToString("yyyy-MM-dd HH:mm:ss") + "--pakowanie nieudane--" + ex.ToString)
 
                         End Try
@@ -252,7 +252,7 @@ Public Class pasek
             ' The archive is written only when the job was not cancelled and at least one file or
             ' folder was queued.
             If BackgroundWorker1.CancellationPending = False Then
-                If list_folderowDoSpakowania.Count = 0 And list_plikowDoSpakowania_skopiowana.Count = 0 Then
+                If list_folderowDoSpakowania.Count = 0 And list_plikowDoSpakowania.Count = 0 Then
                 Else
 
 
@@ -506,10 +506,10 @@ Public Class pasek
                                     Dim di As New DirectoryInfo(folder)
                                     ' Example: source C:\Dane\ and folder C:\Dane\Zdjecia\2020
                                     ' give Zdjecia\2020, created under the target if missing.
-                                    Dim replasc As String = folder.Replace("/", "\").Replace(source, "")
+                                    Dim sciezkaWzgledna As String = folder.Replace("/", "\").Replace(source, "")
 
-                                    If Not System.IO.Directory.Exists(list_folderowDoSkopiowania(w).Item2 & "\" & replasc) Then
-                                        System.IO.Directory.CreateDirectory(list_folderowDoSkopiowania(w).Item2 & "\" & replasc)
+                                    If Not System.IO.Directory.Exists(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna) Then
+                                        System.IO.Directory.CreateDirectory(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna)
                                     End If
 
                                     For Each fsi As FileSystemInfo In di.GetFileSystemInfos()
@@ -531,11 +531,11 @@ Public Class pasek
                                                 Dim odczyt As New FileStream(fsi.FullName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                                                 setLabelTxt(fsi.FullName, Label5)
 
-                                                If File.Exists(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name) Then
+                                                If File.Exists(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna & "\" & fsi.Name) Then
                                                     'LastWriteTime
 
-                                                    If fsi.LastWriteTime > File.GetLastWriteTime(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name) Then
-                                                        Dim zapis As New FileStream(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name, FileMode.Create, FileAccess.Write, FileShare.None)
+                                                    If fsi.LastWriteTime > File.GetLastWriteTime(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna & "\" & fsi.Name) Then
+                                                        Dim zapis As New FileStream(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna & "\" & fsi.Name, FileMode.Create, FileAccess.Write, FileShare.None)
                                                         Dim readbit As Integer
                                                         Dim _Length As Long = odczyt.Length
                                                         ' A 1 MiB buffer here, against 4096 bytes for single
@@ -564,7 +564,7 @@ Public Class pasek
                                                         zapis.Close()
                                                         odczyt.Close()
                                                         If e.Cancel = True Then
-                                                            File.Delete(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name)
+                                                            File.Delete(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna & "\" & fsi.Name)
                                                             Exit For
                                                         End If
                                                         ProgressBar3.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar3)
@@ -580,7 +580,7 @@ Public Class pasek
                                                     End If
 
                                                 Else
-                                                    Dim zapis As New FileStream(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name, FileMode.Create, FileAccess.Write, FileShare.None)
+                                                    Dim zapis As New FileStream(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna & "\" & fsi.Name, FileMode.Create, FileAccess.Write, FileShare.None)
 
 
                                                     Dim readbit As Integer
@@ -607,7 +607,7 @@ Public Class pasek
                                                     zapis.Close()
                                                     odczyt.Close()
                                                     If e.Cancel = True Then
-                                                        File.Delete(list_folderowDoSkopiowania(w).Item2 & "\" & replasc & "\" & fsi.Name)
+                                                        File.Delete(list_folderowDoSkopiowania(w).Item2 & "\" & sciezkaWzgledna & "\" & fsi.Name)
                                                         Exit For
                                                     End If
 
@@ -705,17 +705,17 @@ Public Class pasek
     Private Sub BackgroundWorker2_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
 
         'zapis zdarzeń do dziennika
-        Dim dziennik_path As Integer = FreeFile()
+        Dim dziennik_nr As Integer = FreeFile()
         ' OpenMode.Append keeps earlier runs in the journal. The Pliki folder under the
         ' application directory must already exist.
-        FileOpen(dziennik_path, My.Application.Info.DirectoryPath & "\Pliki\dziennik.txt", OpenMode.Append)
+        FileOpen(dziennik_nr, My.Application.Info.DirectoryPath & "\Pliki\dziennik.txt", OpenMode.Append)
 
         For i = 0 To listaZdarzen.Count - 1
-            PrintLine(dziennik_path, (listaZdarzen(i)).ToString)
+            PrintLine(dziennik_nr, (listaZdarzen(i)).ToString)
 
         Next
 
-        FileClose(dziennik_path)
+        FileClose(dziennik_nr)
 
         'pokazywanie zdarzeń w keepie :)
         For i = 0 To tupleNaForme1.Count - 1
@@ -726,14 +726,14 @@ Public Class pasek
         Next
 
 
-        Dim timStop As TimeSpan = Date.Now - startTime
+        Dim czasWykonania As TimeSpan = Date.Now - startTime
 
         ' The final "+1" step reserved when ProgressBar1.Maximum was set.
         ProgressBar1.Invoke(New addProgressInvoker(AddressOf addProgress), 1, ProgressBar1)
         ' The duration is shown only when Form1.czasTrwania is set. It is rounded to one decimal
         ' of minutes, e.g. 95 s gives 1.6.
         If Form1.czasTrwania = True Then
-            MsgBox("Tworzenie kopii zapasowej wykonane, tworzenie kopii trwało: " + (Math.Round(timStop.TotalMinutes, 1)).ToString + " min.")
+            MsgBox("Tworzenie kopii zapasowej wykonane, tworzenie kopii trwało: " + (Math.Round(czasWykonania.TotalMinutes, 1)).ToString + " min.")
         End If
 
         Me.Close()
