@@ -7,15 +7,15 @@ Module Module1
     Private listener As XDListener
     Private broadcast As IXDBroadcast
     Private WithEvents MainTimer As New System.Timers.Timer
-    Dim p() As Diagnostics.Process
+    Dim procesy() As Diagnostics.Process
     Const SW_HIDE As Integer = 0
     Private Declare Auto Function ShowWindow Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
     Private Declare Auto Function GetConsoleWindow Lib "kernel32.dll" () As IntPtr
     Private Function CheckIfRunning() As Boolean
-        p = Process.GetProcessesByName("Vm-backup(Antena)")
+        procesy = Process.GetProcessesByName("Vm-backup(Antena)")
         ' The current process counts here when it has this name, so more than one means another
         ' instance exists.
-        If p.Count > 1 Then
+        If procesy.Count > 1 Then
             Return True
         Else
             Return False
@@ -27,7 +27,7 @@ Module Module1
         Dim mp As IntPtr = GetConsoleWindow()
         ' The console stays hidden; the process lives on through the message loop started below.
         ShowWindow(mp, SW_HIDE)
-        Console.WriteLine(Diagnostics.Process.GetCurrentProcess.ProcessName.ToString)
+        Console.WriteLine(Diagnostics.Process.GetCurrentProcess.ProcessName)
         broadcast = XDBroadcast.CreateBroadcast(XDTransportMode.WindowsMessaging, True)
         ' Another instance already listens: it shows the paths, and this one ends.
         If CheckIfRunning() Then
@@ -63,8 +63,8 @@ Module Module1
     Private Sub listener_MessageReceived(ByVal sender As Object, ByVal e As XDMessageEventArgs)
         ' The broadcast at startup goes out on the same channel this listener registered, so that
         ' text is only echoed and never treated as a path.
-        If e.DataGram.Message.ToString <> "Zarejestrowano kanał Vm-backup" Then
-            Console.WriteLine(e.DataGram.Message.ToString)
+        If e.DataGram.Message <> "Zarejestrowano kanał Vm-backup" Then
+            Console.WriteLine(e.DataGram.Message)
             ' Rows go to index 0 only while the window is closed. Once it is open, each new path
             ' goes to the last row (Count - 1).
             If Not Windows.Forms.Application.OpenForms().OfType(Of Dodawanieplikow).Any() Then
@@ -76,18 +76,18 @@ Module Module1
                 Dodawanieplikow.BringToFront()
                 ' A path that is neither an existing file nor a folder adds no row, but the window
                 ' is still shown.
-                If System.IO.File.Exists(e.DataGram.Message.ToString) Then
+                If System.IO.File.Exists(e.DataGram.Message) Then
                     Dodawanieplikow.DataGridView1.Rows.Add()
                     ' Column 0 holds the tick for backup, column 1 the path and column 2 a flag.
                     ' Folder rows also colour column 3, so the grid needs at least four columns.
                     Dodawanieplikow.DataGridView1.Rows(0).Cells(0).Value = True
-                    Dodawanieplikow.DataGridView1.Rows(0).Cells(1).Value = e.DataGram.Message.ToString
+                    Dodawanieplikow.DataGridView1.Rows(0).Cells(1).Value = e.DataGram.Message
                     Dodawanieplikow.DataGridView1.Rows(0).Cells(2).Value = True
                 Else
-                    If System.IO.Directory.Exists(e.DataGram.Message.ToString) Then
+                    If System.IO.Directory.Exists(e.DataGram.Message) Then
                         Dodawanieplikow.DataGridView1.Rows.Add()
                         Dodawanieplikow.DataGridView1.Rows(0).Cells(0).Value = True
-                        Dodawanieplikow.DataGridView1.Rows(0).Cells(1).Value = e.DataGram.Message.ToString
+                        Dodawanieplikow.DataGridView1.Rows(0).Cells(1).Value = e.DataGram.Message
                         Dodawanieplikow.DataGridView1.Rows(0).Cells(2).Value = True
                         Dodawanieplikow.DataGridView1.Rows(0).Cells(0).Style.BackColor = Color.FromArgb(192, 255, 255)
                         Dodawanieplikow.DataGridView1.Rows(0).Cells(1).Style.BackColor = Color.FromArgb(192, 255, 255)
@@ -96,16 +96,16 @@ Module Module1
                     End If
                 End If
             Else
-                If System.IO.File.Exists(e.DataGram.Message.ToString) Then
+                If System.IO.File.Exists(e.DataGram.Message) Then
                     Dodawanieplikow.DataGridView1.Rows.Add()
                     Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(0).Value = True
-                    Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(1).Value = e.DataGram.Message.ToString
+                    Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(1).Value = e.DataGram.Message
                     Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(2).Value = True
                 Else
-                    If System.IO.Directory.Exists(e.DataGram.Message.ToString) Then
+                    If System.IO.Directory.Exists(e.DataGram.Message) Then
                         Dodawanieplikow.DataGridView1.Rows.Add()
                         Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(0).Value = True
-                        Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(1).Value = e.DataGram.Message.ToString
+                        Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(1).Value = e.DataGram.Message
                         Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(2).Value = True
                         Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(0).Style.BackColor = Color.FromArgb(192, 255, 255)
                         Dodawanieplikow.DataGridView1.Rows(Dodawanieplikow.DataGridView1.Rows.Count - 1).Cells(1).Style.BackColor = Color.FromArgb(192, 255, 255)
@@ -117,7 +117,7 @@ Module Module1
             Dodawanieplikow.Button1.Focus()
             Dodawanieplikow.Button1.Select()
         Else
-            Console.WriteLine(e.DataGram.Message.ToString)
+            Console.WriteLine(e.DataGram.Message)
         End If
 
     End Sub
